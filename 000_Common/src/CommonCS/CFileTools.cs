@@ -1,7 +1,7 @@
 using System;
 using System.Linq;
 
-internal class CFileTools
+public class CFileTools
 {
     char[] m_czReservedCharacters = new char[] {  '\\', '/', ':', '*', '?', '<', '>', '|', '"' };
     /// <summary>
@@ -19,7 +19,7 @@ internal class CFileTools
         return sRetVal;
     }
     public string GetFileExt(string sSrcPath) { return sSrcPath.Substring(sSrcPath.LastIndexOf(".")); }
-    public string GetFileNameExt(string sSrcPath) { return sSrcPath.Substring(sSrcPath.LastIndexOf("\\") + 1); }
+    public string GetFileNameExt(string sSrcPath) { return sSrcPath.Substring(sSrcPath.LastIndexOfAny(new char[] { '\\', '/' }) + 1); }
     public string GetFileName(string sSrcPath) {
         string sRetVal = GetFileNameExt(sSrcPath);
         return sRetVal.Substring(0, sRetVal.LastIndexOf("."));

@@ -3,7 +3,7 @@ using Microsoft.VisualBasic.CompilerServices;
 
 namespace OneNoteHelper
 {
-    internal class CMath
+    public class CMath
     {
         public CMath()
         {
