@@ -25,8 +25,8 @@ public class CFileTools
         return sRetVal.Substring(0, sRetVal.LastIndexOf("."));
     }
     public string GetFileDirectory(string sSrcPath) {
-        string sTmp = sSrcPath.ToLower();
-        if (sTmp.Length > "file:///".Length && sTmp.Substring(0, "file:///".Length) == "file:///") {
+        string sTmp = sSrcPath;
+        if (sTmp.Length > "file:///".Length && sTmp.Substring(0, "file:///".Length).ToLower() == "file:///") {
             sTmp = sSrcPath.Substring("file:///".Length);
         }
         sTmp = sTmp.Replace("/", "\\");

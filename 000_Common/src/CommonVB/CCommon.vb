@@ -66,9 +66,11 @@ Public Class CCommon
 
     ''' <summary>
     ''' Both names of one file need no copy: CFileTools would delete the target before copying.
+    ''' Backslashes are read as separators where the system does not use them.
     ''' </summary>
     Public Function MoveFile(ByRef sSrcPath As String, ByRef sDstPath As String) As Boolean
-        If String.Compare(Path.GetFullPath(sSrcPath), Path.GetFullPath(sDstPath), True) = 0 Then
+        Dim sSrc As String = Path.GetFullPath(sSrcPath.Replace("\"c, Path.DirectorySeparatorChar))
+        If String.Compare(sSrc, Path.GetFullPath(sDstPath.Replace("\"c, Path.DirectorySeparatorChar)), True) = 0 Then
             Return IsFileExists(sSrcPath)
         End If
         Return m_oFileTools.MoveFile(sSrcPath, sDstPath)
