@@ -114,7 +114,8 @@ namespace Rebex.Mail
                 }
                 if (msg.Subject != null)
                     m_Message.Subject = msg.Subject;
-                if (msg.SentOn.HasValue)
+                // MsgKit writes the least date for a message that has none.
+                if (msg.SentOn.HasValue && msg.SentOn.Value.Year > 1)
                     m_Message.Date = msg.SentOn.Value;
 
                 if (!string.IsNullOrEmpty(msg.BodyText))
@@ -144,6 +145,7 @@ namespace Rebex.Mail
                     }
                     stream.Position = 0;
                     part.Content = new MimeContent(stream);
+                    part.ContentTransferEncoding = ContentEncoding.Base64;
                     if (file != null && file.IsInline && !string.IsNullOrEmpty(file.ContentId))
                     {
                         part.ContentDisposition = new ContentDisposition(ContentDisposition.Inline);
@@ -160,6 +162,8 @@ namespace Rebex.Mail
         // Sorts the MIME tree into body views, linked resources and attachments.
         private void Collect(MimeEntity entity)
         {
+            if (entity == null)
+                return;
             if (entity is MultipartSigned && ((MultipartSigned)entity).Count > 0)
             {
                 m_bSigned = true;
@@ -192,8 +196,6 @@ namespace Rebex.Mail
                 AlternateViews.Add(new AlternateView(text.ContentType.MimeType, text.Text));
                 return;
             }
-            if (entity == null)
-                return;
             if (!entity.IsAttachment && !string.IsNullOrEmpty(entity.ContentId))
                 m_LinkedResources.Add(entity);
             else
@@ -205,11 +207,10 @@ namespace Rebex.Mail
             return AlternateViews.Find(v => string.Equals(v.ContentType.MediaType, mediaType, StringComparison.OrdinalIgnoreCase));
         }
 
+        // A message with no headers at all (new MimeMessage() makes up a date and a Message-Id).
         private static MimeMessage NewMimeMessage()
         {
-            var message = new MimeMessage();
-            message.Headers.Remove(HeaderId.Date);
-            return message;
+            return new MimeMessage(new List<Header>());
         }
 
         // Writes the message as MIME.
