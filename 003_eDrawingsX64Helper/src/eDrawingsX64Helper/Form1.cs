@@ -258,6 +258,37 @@ namespace eDrawingsX64Helper
         #endregion eDrawingsControl Interface Methods
         #region EVENT HANDLERS (Load,FinishedLoadingDocument)
         /// <summary>
+        /// Reads "print DOC PRINTER COPIES PAGES BW LOG" or "convert DOC DESTINATION LOG", wires the
+        /// control's events and opens DOC; the events carry the job on.
+        /// </summary>
+        private void Form1_Load(object sender, EventArgs e) {
+            string[] args = Environment.GetCommandLineArgs(); // args[0] is the program itself
+            if (args.Length < 3) CloseApp(0, "Too few arguments");
+            m_sVerb = args[1];
+            m_sDocumentFile = args[2];
+            if (m_sVerb == m_cPRINT) {
+                if (args.Length < 8) CloseApp(0, "Too few arguments");
+                m_sPrinterName = args[3];
+                int.TryParse(args[4], out m_nCopyesToPrint);
+                m_PagesRange.LoadFromString(args[5]);
+                m_bBWMode = (args[6] == "1");
+                sLogFilePath = args[7];
+            } else {
+                if (args.Length < 5) CloseApp(0, "Too few arguments");
+                m_sDstFilePath = args[3];
+                sLogFilePath = args[4];
+            }
+            MsgToLog("Form1_Load(" + string.Join(" ", args, 1, args.Length - 1) + ")");
+            EModelViewControl viewer = eDrawingControl1.eDrawingControlWrapper;
+            viewer.OnFinishedLoadingDocument += eDrawingsControl_OnFinishedLoadingDocument;
+            viewer.OnFailedLoadingDocument += eDrawingsControl_OnFailedLoadingDocument;
+            viewer.OnFinishedPrintingDocument += eDrawingsControl_OnFinishedPrintingDocument;
+            viewer.OnFailedPrintingDocument += eDrawingsControl_OnFailedPrintingDocument;
+            viewer.OnFinishedSavingDocument += eDrawingsControl_OnFinishedSavingDocument;
+            viewer.OnFailedSavingDocument += eDrawingsControl_OnFailedSavingDocument;
+            viewer.OpenDoc(m_sDocumentFile);
+        }
+        /// <summary>
         /// m_sVerb must equal "print" or "convert" exactly, case included. Any other value ends the
         /// process as a failure.
         /// </summary>
