@@ -80,11 +80,7 @@ Public Class CCommon
         Return Path.Combine(sFolder, sName)
     End Function
 
-    ''' <summary>
-    ''' An empty name is the current folder, which exists.
-    ''' </summary>
     Public Function CreateFolder(ByVal sFolder As String) As Boolean
-        If sFolder.Length = 0 Then Return True
         Try
             Directory.CreateDirectory(sFolder)
             Return True
