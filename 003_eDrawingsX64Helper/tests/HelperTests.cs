@@ -35,7 +35,7 @@ namespace eDrawingsX64Helper.Tests
                 using (Process process = Process.Start(info)) {
                     var error = process.StandardError.ReadToEndAsync();
                     output = process.StandardOutput.ReadToEnd();
-                    if (!process.WaitForExit(60000)) { process.Kill(); Assert.True(false, "helper did not end"); }
+                    if (!process.WaitForExit(60000)) { process.Kill(); Assert.Fail("helper did not end"); }
                     if (attempt < 3 && error.Result.Contains("Could not open display")) continue;
                     return process.ExitCode;
                 }
