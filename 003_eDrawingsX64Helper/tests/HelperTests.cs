@@ -42,11 +42,12 @@ namespace eDrawingsX64Helper.Tests
         }
 
         [Theory]
-        [InlineData("all", "0", 2, "pages=all", "color=True")]
-        [InlineData("1,3-5", "1", 4, "pages=3-5", "color=False")]
-        public void Print_AsksTheControlOncePerCopyAndRange(string pages, string bw, int calls, string page, string color) {
+        [InlineData("all", "2", "0", 2, "pages=all", "color=True")]
+        [InlineData("1,3-5", "2", "1", 4, "pages=3-5", "color=False")]
+        [InlineData("1,3-5", "1", "1", 2, "pages=3-5", "color=False")]
+        public void Print_AsksTheControlOncePerCopyAndRange(string pages, string copies, string bw, int calls, string page, string color) {
             string output;
-            Assert.Equal(0, Run(out output, "print", m_sDoc, "PDF", "2", pages, bw, m_sLog));
+            Assert.Equal(0, Run(out output, "print", m_sDoc, "PDF", copies, pages, bw, m_sLog));
             string[] prints = output.Split('\n').Where(l => l.StartsWith("Print5 ")).ToArray();
             Assert.Equal(calls, prints.Length);
             Assert.All(prints, l => Assert.Contains("printer=PDF orientation=eLandscape", l));

@@ -1,6 +1,6 @@
 // Stand-in for the eDrawings viewer interop types (EModelView): the viewer object with the
-// methods, properties and events the helper uses. No rendering: it checks and copies files,
-// reports print requests on standard output and raises its events through the host's message loop.
+// methods, properties and events the helper uses. No rendering: it checks and copies files, reports
+// finished print jobs on standard output and raises its events through the host's message loop.
 using System;
 using System.Drawing;
 using System.IO;
@@ -65,9 +65,10 @@ namespace EModelView
                 Raise(() => OnFailedPrintingDocument?.Invoke(PrintJobName));
                 return;
             }
-            Console.WriteLine("Print5 " + m_sDocument + " " + m_sPageSetup + " color=" + Color + " type=" + PrintType
-                + " pages=" + (PrintAll ? "all" : PageFirst + "-" + PageLast));
-            Raise(() => OnFinishedPrintingDocument?.Invoke(PrintJobName));
+            // The job's line is written when the job finishes, as a printed sheet comes out then.
+            string sJob = "Print5 " + m_sDocument + " " + m_sPageSetup + " color=" + Color + " type=" + PrintType
+                + " pages=" + (PrintAll ? "all" : PageFirst + "-" + PageLast);
+            Raise(() => { Console.WriteLine(sJob); OnFinishedPrintingDocument?.Invoke(PrintJobName); });
         }
 
         public void Save(string FileName, bool Flag, string Options) {

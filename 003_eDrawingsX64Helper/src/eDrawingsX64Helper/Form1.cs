@@ -26,6 +26,7 @@ namespace eDrawingsX64Helper
         /// </summary>
         [DllImport("kernel32.dll")] static extern void ExitProcess(uint uExitCode);
         int m_nPrintedCopyes;
+        int m_nPrintedJobs;
         int m_nCopyesToPrint;
         private string m_sDstFilePath;
  
@@ -192,6 +193,7 @@ namespace eDrawingsX64Helper
             // Starts from the printer's default orientation; with m_bAutoOrientation the sheet
             // shape decides instead.
             EMVPrintOrientation orientation = EMVPrintOrientation.ePortrait;
+            m_nPrintedJobs = 0;
             PrintDocument defPrintDocument = new PrintDocument();
             try {
                 defPrintDocument.PrinterSettings.PrinterName = m_sPrinterName;
@@ -318,9 +320,10 @@ namespace eDrawingsX64Helper
             PrintDrawing(m_sDocumentFile);
         }
         void eDrawingsControl_OnFinishedPrintingDocument(string PrintJobName) {
-            // Each finished job counts as one copy, and the whole document is printed again until
-            // the target is reached: with 3 copies the job runs three times. A target of 0 or 1
-            // stops after the first job.
+            // A copy is done when the jobs of all its page ranges have finished, and the whole
+            // document is printed again until the target is reached: with 3 copies the job runs
+            // three times. A target of 0 or 1 stops after the first copy.
+            if (!m_PagesRange.bPrintAll && ++m_nPrintedJobs < m_PagesRange.ranges.Count) return;
             m_nPrintedCopyes++;
             if (m_nPrintedCopyes < m_nCopyesToPrint)
                 PrintDrawing(m_sDocumentFile);
