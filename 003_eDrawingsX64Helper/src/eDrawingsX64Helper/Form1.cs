@@ -166,7 +166,7 @@ namespace eDrawingsX64Helper
                     }
                     if (str[i] == ',') {
                         AppendRange(str.Substring(lastSeparatorPos, i - lastSeparatorPos));
-                        lastSeparatorPos = i = i + 1;
+                        lastSeparatorPos = i + 1;
                     }
                 }
                 return (ranges.Count > 0);
