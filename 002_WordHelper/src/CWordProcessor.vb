@@ -735,7 +735,9 @@ Class CWordProcessor
                         Dim oResult As Object = WordDoc.ComputeStatistics(wdStatisticPages)
                         Dim CurRangeIntersection As CWordRange = CurRange.IntersectionWith(New CWordRange(1, oResult))
 
-                        m_ProcessedPagesCounter += CurRangeIntersection.Length()
+                        If Not IsNothing(CurRangeIntersection) Then
+                            m_ProcessedPagesCounter += CurRangeIntersection.Length()
+                        End If
 
                         Call SpannedMsgToLog(" ConvertWordFile(): ExportWordFile() succeed")
                     Else
