@@ -175,9 +175,11 @@ Class CWordProcessor
                 Exit While
             End If
             ' Each value runs from after "charset=" to the first CR, comma, semicolon, '>' or ')',
-            ' with double quotes trimmed. For example, 'charset="utf-8";' gives utf-8.
+            ' or to the end of the text, with double quotes trimmed. For example,
+            ' 'charset="utf-8";' gives utf-8.
             sText = sText.Substring(nPos + sCharsetTag.Length)
-            sCharset = sText.Substring(0, sText.IndexOfAny(EndChars))
+            Dim nEnd As Integer = sText.IndexOfAny(EndChars)
+            sCharset = sText.Substring(0, If(nEnd < 0, sText.Length, nEnd))
             sCharset = sCharset.Trim(TrimChars)
             ' Hashtable.Add throws on a key already present. Swallowing that makes a repeated
             ' charset count once.
@@ -400,6 +402,7 @@ Class CWordProcessor
             'in case of the Window procedure failures before the document opening
             'resulting in the document not being opened and no memory released.
             Call Me.ReleaseCOMServerObject()
+            Call Me.RemoveFile(sProcessableDocument)
             Return False
         End If
 
@@ -799,7 +802,7 @@ Class CWordProcessor
 
         Catch ex As Exception
             Call ErrorMsgToLog("  ExportWordFile(): Document export attempt failed!' Exception message = '" & ex.Message & "'.")
-            Call Me.RemoveFile(sExportFilePath)
+            Call Me.RemoveFile(sTempXPSFile)
             Return False
         End Try
 
