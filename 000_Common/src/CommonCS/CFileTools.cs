@@ -18,11 +18,15 @@ public class CFileTools
         foreach (char c in m_czReservedCharacters) sRetVal = sRetVal.Replace(c, '_');
         return sRetVal;
     }
-    public string GetFileExt(string sSrcPath) { return sSrcPath.Substring(sSrcPath.LastIndexOf(".")); }
+    public string GetFileExt(string sSrcPath) {
+        // A file name without a dot has no extension.
+        string sName = GetFileNameExt(sSrcPath);
+        return sName.Contains(".") ? sName.Substring(sName.LastIndexOf(".")) : "";
+    }
     public string GetFileNameExt(string sSrcPath) { return sSrcPath.Substring(sSrcPath.LastIndexOfAny(new char[] { '\\', '/' }) + 1); }
     public string GetFileName(string sSrcPath) {
         string sRetVal = GetFileNameExt(sSrcPath);
-        return sRetVal.Substring(0, sRetVal.LastIndexOf("."));
+        return sRetVal.Contains(".") ? sRetVal.Substring(0, sRetVal.LastIndexOf(".")) : sRetVal;
     }
     public string GetFileDirectory(string sSrcPath) {
         string sTmp = sSrcPath;
@@ -31,8 +35,9 @@ public class CFileTools
         }
         sTmp = sTmp.Replace("/", "\\");
         int n = sTmp.LastIndexOf("\\");
+        // A bare name has no directory, and a name at the root keeps only the root.
         if (n <= 0)
-          return sTmp;
+          return sTmp.Substring(0, n + 1);
         else
           return sTmp.Substring(0, n);
     }
