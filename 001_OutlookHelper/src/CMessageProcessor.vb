@@ -149,7 +149,7 @@ Friend Class CMessageProcessor
         Return True
     End Function
     '
-    Public Function PrintMessageFile(ByVal sMsgFile As String) As Boolean
+    Public Function PrintMessageFile(ByRef sMsgFile As String) As Boolean
         Dim rc As Boolean = False
         Dim mailDoc, olApp As Object
         '
@@ -163,7 +163,8 @@ Friend Class CMessageProcessor
         End If
 
         ' An EML is first converted to a uniquely named MSG in the same folder. The EML is removed
-        ' whether or not the conversion succeeded.
+        ' whether or not the conversion succeeded; the caller's path then names the MSG, which the
+        ' caller removes.
         If (Me.GetFileExt(sMsgFile).ToLower.CompareTo(".eml") = 0) Then
             Dim sTmpMsgFile As String = CreateUnicueFileName(CombinePath(GetFileDirectory(sMsgFile), GetFileName(sMsgFile) + ".msg"))
             Dim bConverted As Boolean = ConvertEML2MSG(sMsgFile, sTmpMsgFile)
