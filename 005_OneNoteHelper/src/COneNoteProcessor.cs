@@ -1,9 +1,5 @@
 using System;
 using System.Runtime.InteropServices;
-using Microsoft.Win32;
-using Microsoft.VisualBasic;
-using Microsoft.VisualBasic.CompilerServices;
-using System.Diagnostics.CodeAnalysis;
 
 namespace OneNoteHelper
 {
@@ -28,7 +24,7 @@ namespace OneNoteHelper
         [DllImport("user32", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
         private static extern int ShowWindow(nint handle, int nCmdShow);
         const int pfPDF = 3;
-        private Microsoft.Office.Interop.OneNote.Application m_OneNoteApp = default(Microsoft.Office.Interop.OneNote.Application);
+        private Microsoft.Office.Interop.OneNote.Application m_OneNoteApp;
         public string m_sOutputFMT;
         public string m_sOutputFilePath;
         private const bool m_bOwervriteExistingFile = true;
@@ -37,7 +33,7 @@ namespace OneNoteHelper
         public string m_sDocFile;
         public bool OneNoteHelperLoadCMD()
         {
-            bool OneNoteHelperLoadCMD = false;
+            bool bResult = false;
             string[] cmdArgs;
             cmdArgs = Environment.GetCommandLineArgs();
             // Logging stays off until the log path argument is parsed, so early failures go only
@@ -48,7 +44,7 @@ namespace OneNoteHelper
                 MsgToConsole("OneNoteHelperLoadCMD(): Not enough quantity of arguments error!");
                 return false;
             }
-            m_sHelperAction = cmdArgs.GetValue(1).ToString().ToLower();
+            m_sHelperAction = cmdArgs[1].ToLower();
             // Any action other than convert skips argument parsing and returns false.
             if (m_sHelperAction == m_sCONVERT)
             {
@@ -56,27 +52,20 @@ namespace OneNoteHelper
                 // is skipped.
                 if (cmdArgs.Length >= 7)
                 {
-                    this.m_sDocFile = Conversions.ToString(cmdArgs.GetValue(2));
-                    m_sOutputFMT = Conversions.ToString(cmdArgs.GetValue(3).ToString().ToLower());
-                    m_sOutputFilePath = Conversions.ToString(cmdArgs.GetValue(4));
-                    SetLogFilePath(cmdArgs.GetValue(6).ToString().ToLower());
-                    OneNoteHelperLoadCMD = true;
+                    this.m_sDocFile = cmdArgs[2];
+                    m_sOutputFMT = cmdArgs[3].ToLower();
+                    m_sOutputFilePath = cmdArgs[4];
+                    SetLogFilePath(cmdArgs[6].ToLower());
+                    bResult = true;
                 }
                 else
                 {
-                    COneNoteProcessor moveNext = this;
-                    string[] V_2 = new string[5];
-                    V_2[0] = "OneNoteHelperLoadCMD(): Not enough quantity of arguments error! Recieved only ";
-                    V_2[1] = Conversions.ToString(cmdArgs.Length);
-                    V_2[2] = " of ";
-                    V_2[3] = Conversions.ToString(7);
-                    V_2[4] = ".";
-                    moveNext.MsgToConsole(string.Concat(V_2));
+                    MsgToConsole("OneNoteHelperLoadCMD(): Not enough quantity of arguments error! Recieved only " + cmdArgs.Length + " of 7.");
                     return false;
                 }
             }
             SpannedMsgToLog("OneNoteHelperLoadCMD() succeed.");
-            return OneNoteHelperLoadCMD;
+            return bResult;
         }
         public bool OneNoteQuit(object x)
         {
@@ -85,7 +74,7 @@ namespace OneNoteHelper
         }
         public bool ProcessOneNoteFile()
         {
-            bool ProcessOneNoteFile = false;
+            bool bResult = false;
             string OneNoteSection = string.Empty;
             string outputFilePath = m_sOutputFilePath;
             SpannedMsgToLog("ProcessOneNoteFile(): Attempt to process document file '" + m_sDocFile + "'.");
@@ -94,7 +83,7 @@ namespace OneNoteHelper
             if (!this.IsFileExists(ref m_sDocFile))
             {
                 ErrorMsgToLog("ProcessOneNoteFile(): Unable to find file '" + m_sDocFile + "'.");
-                return ProcessOneNoteFile;
+                return bResult;
             }
             else
             {
@@ -106,7 +95,7 @@ namespace OneNoteHelper
                 {
                     ErrorMsgToLog("ProcessOneNoteFile(): Unable to read from file '" + processingFile + "'.");
                     RemoveFile(ref processingFile);
-                    return ProcessOneNoteFile;
+                    return bResult;
                 }
                 try
                 {
@@ -159,13 +148,13 @@ namespace OneNoteHelper
                     SpannedMsgToLog("ProcessOneNoteFile(): Attempt to Publish ('" + TMPFileName + "')");
                     m_OneNoteApp.Publish(OneNoteSection, TMPFileName, Microsoft.Office.Interop.OneNote.PublishFormat.pfPDF);
                     // The result is true only when both the publish and the move succeed.
-                    if (Conversions.ToBoolean(MoveFile(ref TMPFileName, ref outputFilePath)))
+                    if (MoveFile(ref TMPFileName, ref outputFilePath))
                     {
-                        ProcessOneNoteFile = true;
+                        bResult = true;
                     }
                     else
                     {
-                        ProcessOneNoteFile = false;
+                        bResult = false;
                     }
                 }
                 catch (Exception ex)
@@ -174,7 +163,7 @@ namespace OneNoteHelper
                 }
                 ReleaseCOMServerObject();
                 RemoveFile(ref processingFile);
-                return ProcessOneNoteFile;
+                return bResult;
             }
         }
     }
