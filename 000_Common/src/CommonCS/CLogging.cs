@@ -26,7 +26,7 @@ namespace OneNoteHelper
         {
             // The values "no" and "*" switch file logging off; a null path is not caught here, and
             // the resulting exception is swallowed below.
-            if ((m_sLogFilePath == "no") | (m_sLogFilePath == "*"))
+            if ((m_sLogFilePath == "no") || (m_sLogFilePath == "*"))
             {
                 return;
             }
