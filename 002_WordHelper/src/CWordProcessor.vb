@@ -42,7 +42,7 @@ Class CWordProcessor
     Public m_sPrinterName As String = Nothing
     Public m_nCopiesToPrint As Integer = 0
     Public m_bCollatePrintedCopies As Boolean
-    Public m_bFitPagesToPrinterPageSize As Object = False
+    Public m_bFitPagesToPrinterPageSize As Boolean = False
     Public m_sOutputFMT As String = Nothing
     Public m_sOutputFilePath As String = Nothing
     Public m_bOwervriteExistingFile As Boolean
@@ -594,7 +594,6 @@ Class CWordProcessor
     Private Function PrintWordFile(ByRef WordDoc As Object) As Boolean
         Dim bResult As Boolean = False
         Dim sPrintRange As String
-        Dim sTempFilePath As String
         Dim nTwipsPaperWidth As Integer = -1
         Dim nTwipsPaperHeight As Integer = -1
 
@@ -653,7 +652,7 @@ Class CWordProcessor
 
                     ' A last page of -1 means to the end of the document. For example, ranges
                     ' 1..3, 5..5 and 7..-1 give the page string "1-3,5,7-999999".
-                    If sLast = "-1" Then sLast = 999999.ToString
+                    If sLast = "-1" Then sLast = "999999"
 
                     If sPrintRange.Length <> 0 Then
                         sPrintRange = sPrintRange & ","
@@ -667,7 +666,7 @@ Class CWordProcessor
 
                     ' Any range 0..-1 switches the whole job to printing the entire document,
                     ' whatever the other ranges are.
-                    If "0" = sFirst And 999999.ToString = sLast Then
+                    If "0" = sFirst And "999999" = sLast Then
                         wdPrintRange = wdPrintAllDocument
                     End If
 
@@ -785,30 +784,30 @@ Class CWordProcessor
             sExportFilePath = Me.CreateUnicueFileName(sExportFilePath)
         End If
 
-        Dim sTempXPSFile As String = Me.CreateUnicueFileName(CombinePath(GetHelperFolderPath(), GetFileNameExt(sExportFilePath)))
+        Dim sTempExportFile As String = Me.CreateUnicueFileName(CombinePath(GetHelperFolderPath(), GetFileNameExt(sExportFilePath)))
 
         Try
             If (0 = nStart And -1 = nEnd) Then
-                Call SpannedMsgToLog(" ExportWordFile(): try call ExportAsFixedFormat('" & sTempXPSFile & "', " & nExportFormat & ", False ," & wdExportOptimizeForPrint & ", " & wdExportAllDocument & ", , , " & wdExportDocumentWithMarkup & ", True, True, " & wdExportCreateWordBookmarks & ", True, True, " & bIsPdfA & ")")
-                WordDoc.ExportAsFixedFormat(sTempXPSFile, nExportFormat, False, wdExportOptimizeForPrint, wdExportAllDocument, , , wdExportDocumentContent, True, True, wdExportCreateWordBookmarks, True, True, bIsPdfA)
+                Call SpannedMsgToLog(" ExportWordFile(): try call ExportAsFixedFormat('" & sTempExportFile & "', " & nExportFormat & ", False ," & wdExportOptimizeForPrint & ", " & wdExportAllDocument & ", , , " & wdExportDocumentWithMarkup & ", True, True, " & wdExportCreateWordBookmarks & ", True, True, " & bIsPdfA & ")")
+                WordDoc.ExportAsFixedFormat(sTempExportFile, nExportFormat, False, wdExportOptimizeForPrint, wdExportAllDocument, , , wdExportDocumentContent, True, True, wdExportCreateWordBookmarks, True, True, bIsPdfA)
             Else
                 nStart = CMath.Maximum(1, nStart)
-                If -1 = nEnd Then nEnd = 999999.ToString
-                Call SpannedMsgToLog(" ExportWordFile(): try call ExportAsFixedFormat('" & sTempXPSFile & "', " & nExportFormat & ", False ," & wdExportOptimizeForPrint & ", " & wdExportFromTo & ", " & nStart & ", " & nEnd & ", " & wdExportDocumentWithMarkup & ", True, True, " & wdExportCreateWordBookmarks & ", True, True, " & bIsPdfA & ")")
-                WordDoc.ExportAsFixedFormat(sTempXPSFile, nExportFormat, False, wdExportOptimizeForPrint, wdExportFromTo, nStart, nEnd, wdExportDocumentContent, True, True, wdExportCreateWordBookmarks, True, True, bIsPdfA)
+                If -1 = nEnd Then nEnd = 999999
+                Call SpannedMsgToLog(" ExportWordFile(): try call ExportAsFixedFormat('" & sTempExportFile & "', " & nExportFormat & ", False ," & wdExportOptimizeForPrint & ", " & wdExportFromTo & ", " & nStart & ", " & nEnd & ", " & wdExportDocumentWithMarkup & ", True, True, " & wdExportCreateWordBookmarks & ", True, True, " & bIsPdfA & ")")
+                WordDoc.ExportAsFixedFormat(sTempExportFile, nExportFormat, False, wdExportOptimizeForPrint, wdExportFromTo, nStart, nEnd, wdExportDocumentContent, True, True, wdExportCreateWordBookmarks, True, True, bIsPdfA)
             End If
 
             bResult = True
 
         Catch ex As Exception
             Call ErrorMsgToLog("  ExportWordFile(): Document export attempt failed!' Exception message = '" & ex.Message & "'.")
-            Call Me.RemoveFile(sTempXPSFile)
+            Call Me.RemoveFile(sTempExportFile)
             Return False
         End Try
 
         If bResult Then
-            Call SpannedMsgToLog("  ExportWordFile(): Document is exported to '" & sTempXPSFile & "' (" & Me.GetFileLength(sTempXPSFile).ToString & " bytes).")
-            bResult = Me.MoveFile(sTempXPSFile, sExportFilePath)
+            Call SpannedMsgToLog("  ExportWordFile(): Document is exported to '" & sTempExportFile & "' (" & Me.GetFileLength(sTempExportFile).ToString & " bytes).")
+            bResult = Me.MoveFile(sTempExportFile, sExportFilePath)
         Else
             Call ErrorMsgToLog("  ExportWordFile(): Document export attempt failed!'")
         End If
