@@ -197,7 +197,7 @@ Friend Class CMessageProcessor
             ' The major version is the text before the first dot or comma, e.g. "16.0.0.1234"
             ' gives 16. A version with neither makes IndexOfAny return -1, Substring throws, and
             ' the Catch treats it as a load failure.
-            Dim sVersion As Object = olApp.Version.Substring(0, olApp.Version.IndexOfAny(New Char() {Chr(46), Chr(44)}))
+            Dim sVersion As Object = olApp.Version.Substring(0, olApp.Version.IndexOfAny(New Char() {"."c, ","c}))
             ' Major versions below 12 load the file through CreateItemFromTemplate, later ones
             ' through Session.OpenSharedItem.
             If Convert.ToInt32(sVersion) < 12 Then
@@ -277,7 +277,7 @@ Friend Class CMessageProcessor
                 ' mail.
                 For Each att As Attachment In mail.Attachments
                     Dim sFile As String = CreateUnicueFileName(CombinePath(m_sOutFolder, GetAttachmentFileName(att.FileName)))
-                    DirectCast(att, Rebex.Mail.AttachmentBase).Save(sFile)
+                    att.Save(sFile)
                     m_saOutFilesList.Add(sFile)
                 Next
             End If

@@ -1,7 +1,6 @@
 Module Module1
 
     Sub Main()
-        Const sDOWNLOAD As String = "download"
         Dim oMSGProcessor As New CMessageProcessor
         '
         If (Not (oMSGProcessor.MSGHelperLoadCMD())) Then
@@ -11,7 +10,7 @@ Module Module1
         Select Case oMSGProcessor.m_sHelperAction
             ' The download verb exports inbox items and needs no -src. Every other verb goes
             ' through ProcessMSGFile.
-            Case sDOWNLOAD
+            Case CMessageProcessor.m_sDOWNLOAD
                 oMSGProcessor.OLCloseHelperApp(oMSGProcessor.DownloadMSGFiles())
             Case Else
                 oMSGProcessor.OLCloseHelperApp(oMSGProcessor.ProcessMSGFile())
