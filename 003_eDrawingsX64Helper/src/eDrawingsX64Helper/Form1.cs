@@ -214,9 +214,9 @@ namespace eDrawingsX64Helper
             catch { }
             try {
                 // The paper size is the printer's default, not taken from the drawing.
-                PaperKind PaperKindFromDrawing = defPrintDocument.PrinterSettings.DefaultPageSettings.PaperSize.Kind;
+                PaperKind defPaperKind = defPrintDocument.PrinterSettings.DefaultPageSettings.PaperSize.Kind;
                 PaperSourceKind defPaperSource = PaperSourceKind.AutomaticFeed;
-                eDrawingControl1.eDrawingControlWrapper.SetPageSetupOptions(orientation, (int)PaperKindFromDrawing, 0, 0, 1,
+                eDrawingControl1.eDrawingControlWrapper.SetPageSetupOptions(orientation, (int)defPaperKind, 0, 0, 1,
                     (int)defPaperSource, m_sPrinterName, 0, 0, 0, 0);
                 // One call prints the whole document; otherwise there is one call per page range.
                 if (m_PagesRange.bPrintAll)
