@@ -58,7 +58,7 @@ namespace ExpressViewerDll {
             // below then stay unset, the add that called Init fails, and the next add tries the
             // lookup again.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref g, out tempConnectionPoint);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tempConnectionPoint));
+            this.m_ConnectionPoint = tempConnectionPoint;
             // This is created only after the lookup succeeds. That keeps the rule that the list
             // and the connection point are either both set or both null.
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
