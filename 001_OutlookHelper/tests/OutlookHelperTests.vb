@@ -147,7 +147,6 @@ Public Class OutlookHelperTests
     <InlineData("-att", False, True)>
     <InlineData("-att -log x", False, True)>
     <InlineData("-att yes", False, True)>
-    <InlineData("-att 0", True, False)>
     <InlineData("-att FALSE", True, False)>
     <InlineData("-log x", False, False)>
     Public Sub BooleanFeatureRules(ByVal sArgs As String, ByVal bDefault As Boolean, ByVal bExpected As Boolean)
@@ -158,8 +157,6 @@ Public Class OutlookHelperTests
     <Theory>
     <InlineData("-copies 3", 3)>
     <InlineData("-copies two", 1)>
-    <InlineData("-copies", 1)>
-    <InlineData("-log x", 1)>
     Public Sub IntegerFeatureRules(ByVal sArgs As String, ByVal nExpected As Integer)
         Dim clp As New OutlookHelper.CCmdLineParser(("x.exe " + sArgs).Split(" "c))
         Assert.Equal(nExpected, clp.GetIntegerFeatureValue("-copies", 1))

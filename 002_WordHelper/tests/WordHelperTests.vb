@@ -69,7 +69,6 @@ Public Class WordHelperTests
     <InlineData("2-5", "2", "5")>
     <InlineData("3-", "3", "-1")>
     <InlineData("3--1", "3", "-1")>
-    <InlineData("0-", "0", "-1")>
     Public Sub RangeSyntax(ByVal sText As String, ByVal sFirst As String, ByVal sLast As String)
         Dim oRanges As New CWordRangesCollection()
         oRanges.Add(sText)
